@@ -1,0 +1,14 @@
+Public Class AboutBox
+
+    Private Sub AboutBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Text = "About " & My.Application.Info.ProductName
+        lblProductName.Text = My.Application.Info.ProductName
+        lblVersion.Text = "Version " & My.Application.Info.Version.ToString
+        lblCopyright.Text = My.Application.Info.Copyright
+        lblDescription.Text = My.Application.Info.Description
+    End Sub
+
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        Me.Close()
+    End Sub
+End Class
