@@ -461,10 +461,9 @@ Public Class frmMain
 
             img = New Bitmap(512, 512, PixelFormat.Format24bppRgb)
             gr = System.Drawing.Graphics.FromImage(img)
-            ' The first transform cancels the resolution ratio that DrawImage applies when drawing
-            ' at a point. The second stretches one tile of size_new source pixels onto 512×512.
-            ' Example: a 128-pixel tile is scaled by 4.
-            gr.ScaleTransform(source_img.HorizontalResolution / img.HorizontalResolution, source_img.VerticalResolution / img.VerticalResolution)
+            ' Each tile is drawn into a rectangle of its own size, so no resolution ratio applies (a
+            ' new Bitmap has none under Mono). The transform stretches one tile of size_new source
+            ' pixels onto 512×512. Example: a 128-pixel tile is scaled by 4.
             gr.ScaleTransform(512 / size_new.Width, 512 / size_new.Height)
             gr.InterpolationMode = InterpolationMode.HighQualityBicubic
 
@@ -529,9 +528,10 @@ Public Class frmMain
 
                     rec.Location = New Point(selection_rect.X + (X * size_new.Width), selection_rect.Y + (Y * size_new.Height))
 
-                    gr.DrawImage(source_img, 0, 0, rec, GraphicsUnit.Pixel)
+                    gr.DrawImage(source_img, New Rectangle(0, 0, rec.Width, rec.Height), rec, GraphicsUnit.Pixel)
                     ' Each tile passes through an in-memory BMP so TextureLoader can convert it to
-                    ' DXTFormat. The stream is rewound before loading.
+                    ' DXTFormat. The stream is emptied before saving and rewound before loading.
+                    msHead.SetLength(0)
                     img.Save(msHead, ImageFormat.Bmp)
                     msHead.Seek(0, SeekOrigin.Begin)
 
