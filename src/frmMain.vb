@@ -43,10 +43,20 @@ Public Class frmMain
 
     Public Sub MakeThumbnail()
         ' Image.FromFile keeps its file open until the image is disposed. pic.Image below is a
-        ' separate scaled copy and is disposed on its own.
+        ' separate scaled copy and is disposed on its own. The previous image is disposed only
+        ' once the new one has loaded; a file that is no image leaves it in place.
+        Dim new_img As Image
+        Try
+            new_img = Image.FromFile(filename, True)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, filename, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            cmdSlice.Enabled = Not source_img Is Nothing
+            grp.Enabled = cmdSlice.Enabled
+            Exit Sub
+        End Try
         If Not source_img Is Nothing Then source_img.Dispose()
 
-        source_img = Image.FromFile(filename, True)
+        source_img = new_img
 
         pic.SizeMode = PictureBoxSizeMode.AutoSize
         If Not pic.Image Is Nothing Then pic.Image.Dispose()
@@ -392,10 +402,10 @@ Public Class frmMain
             ' them at X+37.5, X+75, and so on up to X+262.5.
             e.Graphics.DrawLine(p, CSng(sel_rect.X + ((num * sel_rect.Width) / count)), sel_rect.Y, CSng(sel_rect.X + ((num * sel_rect.Width) / count)), sel_rect.Y + sel_rect.Height)
             e.Graphics.DrawLine(p, sel_rect.X, CSng(sel_rect.Y + ((num * sel_rect.Height) / count)), sel_rect.X + sel_rect.Width, CSng(sel_rect.Y + ((num * sel_rect.Height) / count)))
-            e.Graphics.FillRectangle(New SolidBrush(Color.Yellow), sel_rect.X - 2, sel_rect.Y - 2, 5, 5)
-            e.Graphics.FillRectangle(New SolidBrush(Color.Yellow), sel_rect.X + sel_rect.Width - 2, sel_rect.Y - 2, 5, 5)
-            e.Graphics.FillRectangle(New SolidBrush(Color.Yellow), sel_rect.X - 2, sel_rect.Y + sel_rect.Height - 2, 5, 5)
-            e.Graphics.FillRectangle(New SolidBrush(Color.Yellow), sel_rect.X + sel_rect.Width - 2, sel_rect.Y + sel_rect.Height - 2, 5, 5)
+            e.Graphics.FillRectangle(Brushes.Yellow, sel_rect.X - 2, sel_rect.Y - 2, 5, 5)
+            e.Graphics.FillRectangle(Brushes.Yellow, sel_rect.X + sel_rect.Width - 2, sel_rect.Y - 2, 5, 5)
+            e.Graphics.FillRectangle(Brushes.Yellow, sel_rect.X - 2, sel_rect.Y + sel_rect.Height - 2, 5, 5)
+            e.Graphics.FillRectangle(Brushes.Yellow, sel_rect.X + sel_rect.Width - 2, sel_rect.Y + sel_rect.Height - 2, 5, 5)
         Next
 
         p.Dispose()
@@ -518,38 +528,43 @@ Public Class frmMain
             ' texture. It is disposed only after the loop.
             Dim dev As New Device(0, DeviceType.Hardware, Me.Handle, CreateFlags.HardwareVertexProcessing, pp)
 
-            Dim GPUTexture As Texture
+            Dim GPUTexture As Texture = Nothing
 
-            For Y As Integer = 0 To count - 1
-                For X As Integer = 0 To count - 1
-                    ' Clearing wipes the previous tile and leaves black any part of rec outside
-                    ' the source image.
-                    gr.Clear(Color.Black)
+            ' Whatever throws, the device, the last texture, the graphics and the bitmap are disposed
+            ' and the cursor is restored.
+            Try
+                For Y As Integer = 0 To count - 1
+                    For X As Integer = 0 To count - 1
+                        ' Clearing wipes the previous tile and leaves black any part of rec outside
+                        ' the source image.
+                        gr.Clear(Color.Black)
 
-                    rec.Location = New Point(selection_rect.X + (X * size_new.Width), selection_rect.Y + (Y * size_new.Height))
+                        rec.Location = New Point(selection_rect.X + (X * size_new.Width), selection_rect.Y + (Y * size_new.Height))
 
-                    gr.DrawImage(source_img, New Rectangle(0, 0, rec.Width, rec.Height), rec, GraphicsUnit.Pixel)
-                    ' Each tile passes through an in-memory BMP so TextureLoader can convert it to
-                    ' DXTFormat. The stream is emptied before saving and rewound before loading.
-                    msHead.SetLength(0)
-                    img.Save(msHead, ImageFormat.Bmp)
-                    msHead.Seek(0, SeekOrigin.Begin)
+                        gr.DrawImage(source_img, New Rectangle(0, 0, rec.Width, rec.Height), rec, GraphicsUnit.Pixel)
+                        ' Each tile passes through an in-memory BMP so TextureLoader can convert it to
+                        ' DXTFormat. The stream is emptied before saving and rewound before loading.
+                        msHead.SetLength(0)
+                        img.Save(msHead, ImageFormat.Bmp)
+                        msHead.Seek(0, SeekOrigin.Begin)
 
-                    ' Size 512 matches the bitmap; a single mip level with no filtering.
-                    GPUTexture = TextureLoader.FromStream(dev, msHead, 512, 512, 1, Usage.None, DXTFormat, Pool.Managed, Filter.None, Filter.None, 0)
+                        ' Size 512 matches the bitmap; a single mip level with no filtering.
+                        GPUTexture = TextureLoader.FromStream(dev, msHead, 512, 512, 1, Usage.None, DXTFormat, Pool.Managed, Filter.None, Filter.None, 0)
 
-                    ' X is the column. X 3, Y 5 gives tx03x05 plus the extension.
-                    TextureLoader.Save(p & "\tx0" & X & "x0" & Y & ext, file_format, GPUTexture)
+                        ' X is the column. X 3, Y 5 gives tx03x05 plus the extension.
+                        TextureLoader.Save(p & "\tx0" & X & "x0" & Y & ext, file_format, GPUTexture)
 
-                    GPUTexture.Dispose()
+                        GPUTexture.Dispose()
+                    Next
                 Next
-            Next
+            Finally
+                If Not GPUTexture Is Nothing Then GPUTexture.Dispose()
+                dev.Dispose()
+                gr.Dispose()
+                img.Dispose()
 
-            dev.Dispose()
-            gr.Dispose()
-            img.Dispose()
-
-            Me.Cursor = Cursors.Default
+                Me.Cursor = Cursors.Default
+            End Try
         End If
     End Sub
 

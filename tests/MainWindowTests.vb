@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 Public Class MainWindowTests
@@ -27,6 +28,28 @@ Public Class MainWindowTests
         Assert.Equal(file & " (1024x768)", form.tsFilename.Text)
         Assert.True(form.chkSquare.Checked And form.cmdSlice.Enabled And form.grp.Enabled)
         Assert.Equal("0; 0", form.txtPos.Text)
+        Assert.Equal("768; 768", form.txtSize.Text)
+        form.Close()
+    End Sub
+
+    <Fact>
+    Sub OpenOfAFileThatIsNoImageKeepsThePicture()
+        Dim file As String = NewImage(1024, 768)
+        Dim notes As String = Path.Combine(Path.GetDirectoryName(file), "notes.txt")
+        IO.File.WriteAllText(notes, "no image")
+        Dim answerOK = Sub() Answer(Sub(dlg) Button(dlg, "OK").PerformClick(), notes)
+
+        answerOK()
+        Dim form As Slice.frmMain = Open(notes)
+        Assert.False(form.cmdSlice.Enabled Or form.grp.Enabled)
+
+        Open(file, form)
+        answerOK()
+        Open(notes, form)
+        Assert.Equal(New Size(683, 512), form.pic.Image.Size)
+        Assert.Equal(file & " (1024x768)", form.tsFilename.Text)
+        Assert.True(form.cmdSlice.Enabled And form.grp.Enabled)
+        form.cmdSelAll.PerformClick()
         Assert.Equal("768; 768", form.txtSize.Text)
         form.Close()
     End Sub

@@ -35,12 +35,12 @@ Module Ui
     End Function
 
     ''' <summary>
-    ''' Runs act on the next modal dialog that opens on this thread.
+    ''' Runs act on the next modal dialog that opens on this thread, titled title if one is given.
     ''' </summary>
-    Sub Answer(ByVal act As Action(Of Form))
+    Sub Answer(ByVal act As Action(Of Form), Optional ByVal title As String = Nothing)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
-                               Dim dlg As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                               Dim dlg As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso (title Is Nothing OrElse f.Text = title))
                                If dlg Is Nothing Then Exit Sub
                                t.Dispose()
                                act(dlg)
@@ -53,12 +53,16 @@ Module Ui
     End Function
 
     ''' <summary>
-    ''' Shows a new main window and opens file with the toolbar's Open button, typing the name
-    ''' into the file dialog.
+    ''' Opens file with the toolbar's Open button of form, or of a new main window, typing the
+    ''' name into the file dialog.
     ''' </summary>
-    Function Open(ByVal file As String) As Slice.frmMain
-        Dim form As New Slice.frmMain
-        form.Show()
+    Function Open(ByVal file As String, Optional ByVal form As Slice.frmMain = Nothing) As Slice.frmMain
+        If form Is Nothing Then
+            form = New Slice.frmMain
+            form.Show()
+        End If
+        ' A folder with no pictures: Mono's dialog hangs when closed while it draws their thumbnails.
+        form.ofd.InitialDirectory = AppDomain.CurrentDomain.BaseDirectory
         Answer(Sub(dlg)
                    dlg.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
                    Button(dlg, "Open").PerformClick()
