@@ -464,8 +464,8 @@ Public Class frmMain
             rec.Location = selection_rect.Location
             rec.Size = size_new
 
-            Dim file_format As ImageFileFormat = 0
-            Dim DXTFormat As Format = 21
+            Dim file_format As ImageFileFormat = ImageFileFormat.Bmp
+            Dim DXTFormat As Format = Format.A8R8G8B8
             Dim ext$ = ".bmp"
             Dim msHead As New MemoryStream
 
