@@ -108,7 +108,7 @@ Public Class frmMain
     Private Sub pic_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pic.MouseDown
         btndown = True
         If pic.Image Is Nothing Then Exit Sub
-        If isWithinResizeArea(e.Location, resize_corner) Then
+        If IsWithinResizeArea(e.Location, resize_corner) Then
             resizing = True
         Else
             resizing = False
@@ -211,26 +211,26 @@ Public Class frmMain
                     End If
 
                 ElseIf resize_corner = 2 Then
-                    ' topright holds Location + (0, Height), the bottom-left corner. It stays
-                    ' fixed while the top and right edges follow the mouse.
-                    Dim topright As Point = sel_rect.Location + New Point(0, sel_rect.Height)
+                    ' The bottom-left corner stays fixed while the top and right edges follow the
+                    ' mouse.
+                    Dim bottomleft As Point = sel_rect.Location + New Point(0, sel_rect.Height)
 
-                    sel_rect.Width = e.X - topright.X
-                    sel_rect.Height = topright.Y - e.Y
+                    sel_rect.Width = e.X - bottomleft.X
+                    sel_rect.Height = bottomleft.Y - e.Y
                     sel_rect.Y = e.Y
 
                     If chkSquare.Checked Then sel_rect.Width = sel_rect.Height
                     If sel_rect.X + sel_rect.Width > pic.Image.Width Then
-                        sel_rect.Width = pic.Image.Width - topright.X
+                        sel_rect.Width = pic.Image.Width - bottomleft.X
                         If chkSquare.Checked Then
-                            sel_rect.Y = topright.Y - sel_rect.Width
+                            sel_rect.Y = bottomleft.Y - sel_rect.Width
                             sel_rect.Height = sel_rect.Width
                         End If
                     End If
 
                     If sel_rect.Y < 0 Then
                         sel_rect.Y = 0
-                        sel_rect.Height = topright.Y
+                        sel_rect.Height = bottomleft.Y
                         If chkSquare.Checked Then sel_rect.Width = sel_rect.Height
                     End If
 
@@ -289,7 +289,7 @@ Public Class frmMain
         If Not resizing And Not e.Button = Windows.Forms.MouseButtons.Right Then
             ' Passing Nothing hands a temporary Byte to the ByRef parameter. Hovering therefore
             ' only changes the cursor; resize_corner is set only at MouseDown.
-            isWithinResizeArea(e.Location, Nothing)
+            IsWithinResizeArea(e.Location, Nothing)
         End If
 
     End Sub
@@ -346,15 +346,15 @@ Public Class frmMain
     ''' top-left, 2 top-right, 3 bottom-right, 4 bottom-left; the resize branches and CheckSelection
     ''' use the same codes.
     ''' </summary>
-    Public Function isWithinResizeArea(ByVal pt As Point, Optional ByRef ret As Byte = Nothing) As Boolean
-        ' Bottom Achor
+    Public Function IsWithinResizeArea(ByVal pt As Point, Optional ByRef ret As Byte = Nothing) As Boolean
+        ' Bottom right
         If IsWithinArea(pt, sel_rect.Location + sel_rect.Size) Then
             ret = 3
             Me.Cursor = Cursors.SizeNWSE
             Return True
         End If
 
-        ' Top Achor
+        ' Top left
         If IsWithinArea(pt, sel_rect.Location) Then
             ret = 1
             Me.Cursor = Cursors.SizeNWSE
@@ -465,9 +465,9 @@ Public Class frmMain
             rec.Size = size_new
 
             Dim file_format As ImageFileFormat = ImageFileFormat.Bmp
-            Dim DXTFormat As Format = Format.A8R8G8B8
+            Dim texture_format As Format = Format.A8R8G8B8
             Dim ext$ = ".bmp"
-            Dim msHead As New MemoryStream
+            Dim msTile As New MemoryStream
 
             img = New Bitmap(512, 512, PixelFormat.Format24bppRgb)
             gr = System.Drawing.Graphics.FromImage(img)
@@ -479,43 +479,43 @@ Public Class frmMain
 
             ' These strings must match the items added in frmMain_Load. Bitmap and Jpeg still go
             ' through an R8G8B8 texture; only the saved file type differs. If nothing matches, the
-            ' initial file_format, DXTFormat and ".bmp" stay.
+            ' initial file_format, texture_format and ".bmp" stay.
             Select Case cboFormat.SelectedItem
                 Case "Bitmap"
                     file_format = ImageFileFormat.Bmp
-                    DXTFormat = Format.R8G8B8
+                    texture_format = Format.R8G8B8
                     ext = ".bmp"
                 Case "Jpeg"
                     file_format = ImageFileFormat.Jpg
-                    DXTFormat = Format.R8G8B8
+                    texture_format = Format.R8G8B8
                     ext = ".jpg"
                 Case "R8G8B8"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.R8G8B8
+                    texture_format = Format.R8G8B8
                     ext = ".dds"
                 Case "A8R8G8B8"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.A8R8G8B8
+                    texture_format = Format.A8R8G8B8
                     ext = ".dds"
                 Case "DXT1"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.Dxt1
+                    texture_format = Format.Dxt1
                     ext = ".dds"
                 Case "DXT2"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.Dxt2
+                    texture_format = Format.Dxt2
                     ext = ".dds"
                 Case "DXT3"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.Dxt3
+                    texture_format = Format.Dxt3
                     ext = ".dds"
                 Case "DXT4"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.Dxt4
+                    texture_format = Format.Dxt4
                     ext = ".dds"
                 Case "DXT5"
                     file_format = ImageFileFormat.Dds
-                    DXTFormat = Format.Dxt5
+                    texture_format = Format.Dxt5
                     ext = ".dds"
             End Select
 
@@ -543,13 +543,13 @@ Public Class frmMain
 
                         gr.DrawImage(source_img, New Rectangle(0, 0, rec.Width, rec.Height), rec, GraphicsUnit.Pixel)
                         ' Each tile passes through an in-memory BMP so TextureLoader can convert it to
-                        ' DXTFormat. The stream is emptied before saving and rewound before loading.
-                        msHead.SetLength(0)
-                        img.Save(msHead, ImageFormat.Bmp)
-                        msHead.Seek(0, SeekOrigin.Begin)
+                        ' texture_format. The stream is emptied before saving and rewound before loading.
+                        msTile.SetLength(0)
+                        img.Save(msTile, ImageFormat.Bmp)
+                        msTile.Seek(0, SeekOrigin.Begin)
 
                         ' Size 512 matches the bitmap; a single mip level with no filtering.
-                        GPUTexture = TextureLoader.FromStream(dev, msHead, 512, 512, 1, Usage.None, DXTFormat, Pool.Managed, Filter.None, Filter.None, 0)
+                        GPUTexture = TextureLoader.FromStream(dev, msTile, 512, 512, 1, Usage.None, texture_format, Pool.Managed, Filter.None, Filter.None, 0)
 
                         ' X is the column. X 3, Y 5 gives tx03x05 plus the extension.
                         TextureLoader.Save(p & "\tx0" & X & "x0" & Y & ext, file_format, GPUTexture)
