@@ -183,7 +183,7 @@ Public Class frmMain
                 ' set after Width so the right edge stays on orig.X. Each edge clamp squares again
                 ' against the same fixed corner.
                 If resize_corner = 1 Then
-                    Dim orig As New Point(sel_rect.Location + sel_rect.Size)
+                    Dim orig As Point = sel_rect.Location + sel_rect.Size
                     sel_rect.Size = orig - e.Location
                     sel_rect.Location = e.Location
 
@@ -393,7 +393,7 @@ Public Class frmMain
         If pic.Image Is Nothing Then Exit Sub
 
         Dim p As New Pen(Color.Red)
-        p.DashStyle = Drawing2D.DashStyle.Dash
+        p.DashStyle = DashStyle.Dash
 
         e.Graphics.DrawRectangle(p, sel_rect)
 
@@ -470,7 +470,7 @@ Public Class frmMain
             Dim msTile As New MemoryStream
 
             img = New Bitmap(512, 512, PixelFormat.Format24bppRgb)
-            gr = System.Drawing.Graphics.FromImage(img)
+            gr = Graphics.FromImage(img)
             ' Each tile is drawn into a rectangle of its own size, so no resolution ratio applies (a
             ' new Bitmap has none under Mono). The transform stretches one tile of size_new source
             ' pixels onto 512×512. Example: a 128-pixel tile is scaled by 4.
@@ -522,7 +522,7 @@ Public Class frmMain
             'DXT
             Dim pp As New PresentParameters
             pp.Windowed = True
-            pp.SwapEffect = [SwapEffect].Discard
+            pp.SwapEffect = SwapEffect.Discard
             pp.PresentationInterval = PresentInterval.One
             ' One device serves every tile, because TextureLoader needs it to create and save each
             ' texture. It is disposed only after the loop.
@@ -622,10 +622,6 @@ Public Class frmMain
         cboFormat.Items.Add("A8R8G8B8")
         cboFormat.SelectedItem = "A8R8G8B8"
 
-
-        Dim g As Graphics = pic.CreateGraphics()
-        g.Dispose()
-
     End Sub
 
     Private Sub pic_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles pic.DragEnter
@@ -646,7 +642,7 @@ Public Class frmMain
             grp.Enabled = True
             sel_rect = Rectangle.Empty
 
-            filename = MyFiles(0).ToString
+            filename = MyFiles(0)
             If filename = "" Then Exit Sub
             MakeThumbnail()
         End If
